@@ -241,4 +241,35 @@ namespace SKSYSTEMINFOLib
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
         void AboutBox();
     }
+
+    /// <summary>
+    /// The control's event dispinterface. It declares no events, so its sinks implement nothing.
+    /// </summary>
+    [ComImport]
+    [Guid("6B459CE7-9F97-11D5-B7BA-00C0F02DFC67")]
+    [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDispatchable)]
+    [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
+    public interface _DSKSystemInfoEvents
+    {
+    }
+
+    /// <summary>
+    /// The .NET event interface for _DSKSystemInfoEvents, served by _DSKSystemInfoEvents_EventProvider.
+    /// </summary>
+    [ComEventInterface(typeof(_DSKSystemInfoEvents), typeof(_DSKSystemInfoEvents_EventProvider))]
+    [TypeLibType(TypeLibTypeFlags.FHidden)]
+    [ComVisible(false)]
+    public interface _DSKSystemInfoEvents_Event
+    {
+    }
+
+    /// <summary>
+    /// The coclass interface: the control's default interface and its events, created as SKSystemInfoClass.
+    /// </summary>
+    [ComImport]
+    [Guid("6B459CE6-9F97-11D5-B7BA-00C0F02DFC67")]
+    [CoClass(typeof(SKSystemInfoClass))]
+    public interface SKSystemInfo : _DSKSystemInfo, _DSKSystemInfoEvents_Event
+    {
+    }
 }

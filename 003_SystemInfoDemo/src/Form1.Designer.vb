@@ -47,7 +47,7 @@ Partial Public Class Form1
         Me.AxSKSystemInfo.Enabled = True
         Me.AxSKSystemInfo.Location = New System.Drawing.Point(344, 8)
         Me.AxSKSystemInfo.Name = "AxSKSystemInfo"
-        Me.AxSKSystemInfo.OcxState = CType(resources.GetObject("AxSKSystemInfo.OcxState"), System.Windows.Forms.AxHost.State)
+        Me.AxSKSystemInfo.OcxState = CType(resources.GetObject("AxSKSystemInfo.OcxState"), AxSKSYSTEMINFOLib.AxSKSystemInfo.State)
         Me.AxSKSystemInfo.Size = New System.Drawing.Size(32, 32)
         Me.AxSKSystemInfo.TabIndex = 0
         '
