@@ -15,14 +15,14 @@ Public Class ControlTests
     <Fact>
     Public Sub BlackListKeepsEntriesInOrderAdded()
         Dim list As Object = Nothing
-        Assert.Equal(0, Ax.TcpConnectionBlackListAdd("10.0.0.1", 1000, "10.0.0.2", 80, 0))
-        Assert.Equal(0, Ax.TcpConnectionBlackListAdd("10.0.0.1", 1001, "10.0.0.3", 443, 1))
+        Assert.Equal(0, Ax.TcpConnectionBlackListAdd("127.0.0.1", 1000, "127.0.0.2", 80, 0))
+        Assert.Equal(0, Ax.TcpConnectionBlackListAdd("127.0.0.1", 1001, "127.0.0.3", 443, 1))
         Assert.Equal(0, Ax.TcpConnectionBlackListGetInfo(list))
-        Assert.Equal(New Object(,) {{"10.0.0.1", 1000, "10.0.0.2", 80, 0}, {"10.0.0.1", 1001, "10.0.0.3", 443, 1}}, list)
-        Assert.Equal(0, Ax.TcpConnectionBlackListDel("10.0.0.1", 1000, "10.0.0.2", 80, 0))
+        Assert.Equal(New Object(,) {{"127.0.0.1", 1000, "127.0.0.2", 80, 0}, {"127.0.0.1", 1001, "127.0.0.3", 443, 1}}, list)
+        Assert.Equal(0, Ax.TcpConnectionBlackListDel("127.0.0.1", 1000, "127.0.0.2", 80, 0))
         Ax.TcpConnectionBlackListGetInfo(list)
-        Assert.Equal(New Object(,) {{"10.0.0.1", 1001, "10.0.0.3", 443, 1}}, list)
-        Assert.NotEqual(0, Ax.TcpConnectionBlackListDel("10.0.0.1", 1000, "10.0.0.2", 80, 0))
+        Assert.Equal(New Object(,) {{"127.0.0.1", 1001, "127.0.0.3", 443, 1}}, list)
+        Assert.NotEqual(0, Ax.TcpConnectionBlackListDel("127.0.0.1", 1000, "127.0.0.2", 80, 0))
     End Sub
 
     <Fact>
