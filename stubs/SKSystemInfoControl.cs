@@ -73,9 +73,9 @@ namespace Stubs
             return networkInterface.GetIPProperties().GetIPv4Properties();
         }
 
-        private static bool IsIPv4(IPEndPoint endPoint)
+        private static bool IsIPv4(IPAddress address)
         {
-            return endPoint.AddressFamily == AddressFamily.InterNetwork;
+            return address.AddressFamily == AddressFamily.InterNetwork;
         }
 
         public int GetAddressTranslationTableInfo(ref object pvarAddressTranslationTableInfo)
@@ -105,7 +105,7 @@ namespace Stubs
         public int GetIpAddressTableInfo(ref object pvarIpAddrTableInfo)
         {
             return Table(ref pvarIpAddrTableInfo, 3, NetworkInterface.GetAllNetworkInterfaces().SelectMany(i => i.GetIPProperties().UnicastAddresses
-                .Where(a => a.Address.AddressFamily == AddressFamily.InterNetwork)
+                .Where(a => IsIPv4(a.Address))
                 .Select(a => new object[] { a.Address, a.IPv4Mask, IPv4(i).Index })));
         }
 
@@ -121,7 +121,7 @@ namespace Stubs
 
         public int GetTcpConnectTableInfo(ref object pvarTcpConnTableInfo)
         {
-            return Table(ref pvarTcpConnTableInfo, 5, global.GetActiveTcpConnections().Where(c => IsIPv4(c.LocalEndPoint)).Select(c => new object[]
+            return Table(ref pvarTcpConnTableInfo, 5, global.GetActiveTcpConnections().Where(c => IsIPv4(c.LocalEndPoint.Address)).Select(c => new object[]
             {
                 c.LocalEndPoint.Address, c.LocalEndPoint.Port, c.RemoteEndPoint.Address, c.RemoteEndPoint.Port, c.State
             }));
@@ -134,7 +134,7 @@ namespace Stubs
 
         public int GetUdpConnectTableInfo(ref object pvarUdpConnTableInfo)
         {
-            return Table(ref pvarUdpConnTableInfo, 2, global.GetActiveUdpListeners().Where(IsIPv4).Select(e => new object[] { e.Address, e.Port }));
+            return Table(ref pvarUdpConnTableInfo, 2, global.GetActiveUdpListeners().Where(e => IsIPv4(e.Address)).Select(e => new object[] { e.Address, e.Port }));
         }
 
         public int GetUdpInfo(ref object pvarUdpInfo)
@@ -166,7 +166,7 @@ namespace Stubs
         }
 
         /// <summary>
-        /// ss -K lists each socket it destroys under its header line.
+        /// ss -K -H lists each socket it destroys, one a line, with no header line.
         /// </summary>
         public int TcpConnectionReset(string strLocalAddress, int lLocalPort, string strRemoteAddress, int lRemotePort, int lFlags)
         {
