@@ -31,80 +31,70 @@ namespace AxSKSYSTEMINFOLib {
             if ((this.ocx == null)) {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetAddressTranslationTableInfo", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int pRetVal = this.ocx.GetAddressTranslationTableInfo(ref pvarAddressTranslationTableInfo);
-            return pRetVal;
+            return this.ocx.GetAddressTranslationTableInfo(ref pvarAddressTranslationTableInfo);
         }
 
         public virtual int GetIcmpInfo(ref object pvarIcmpInfo) {
             if ((this.ocx == null)) {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetIcmpInfo", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int pRetVal = this.ocx.GetIcmpInfo(ref pvarIcmpInfo);
-            return pRetVal;
+            return this.ocx.GetIcmpInfo(ref pvarIcmpInfo);
         }
 
         public virtual int GetInterfacesTableInfo(ref object pvarIfcTableInfo) {
             if ((this.ocx == null)) {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetInterfacesTableInfo", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int pRetVal = this.ocx.GetInterfacesTableInfo(ref pvarIfcTableInfo);
-            return pRetVal;
+            return this.ocx.GetInterfacesTableInfo(ref pvarIfcTableInfo);
         }
 
         public virtual int GetIpAddressTableInfo(ref object pvarIpAddrTableInfo) {
             if ((this.ocx == null)) {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetIpAddressTableInfo", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int pRetVal = this.ocx.GetIpAddressTableInfo(ref pvarIpAddrTableInfo);
-            return pRetVal;
+            return this.ocx.GetIpAddressTableInfo(ref pvarIpAddrTableInfo);
         }
 
         public virtual int GetIpInfo(ref object pvarIpInfo) {
             if ((this.ocx == null)) {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetIpInfo", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int pRetVal = this.ocx.GetIpInfo(ref pvarIpInfo);
-            return pRetVal;
+            return this.ocx.GetIpInfo(ref pvarIpInfo);
         }
 
         public virtual int GetIpRoutingTableInfo(ref object pvarIpRoutingTableInfo) {
             if ((this.ocx == null)) {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetIpRoutingTableInfo", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int pRetVal = this.ocx.GetIpRoutingTableInfo(ref pvarIpRoutingTableInfo);
-            return pRetVal;
+            return this.ocx.GetIpRoutingTableInfo(ref pvarIpRoutingTableInfo);
         }
 
         public virtual int GetTcpConnectTableInfo(ref object pvarTcpConnTableInfo) {
             if ((this.ocx == null)) {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetTcpConnectTableInfo", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int pRetVal = this.ocx.GetTcpConnectTableInfo(ref pvarTcpConnTableInfo);
-            return pRetVal;
+            return this.ocx.GetTcpConnectTableInfo(ref pvarTcpConnTableInfo);
         }
 
         public virtual int GetTcpInfo(ref object pvarTcpInfo) {
             if ((this.ocx == null)) {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetTcpInfo", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int pRetVal = this.ocx.GetTcpInfo(ref pvarTcpInfo);
-            return pRetVal;
+            return this.ocx.GetTcpInfo(ref pvarTcpInfo);
         }
 
         public virtual int GetUdpConnectTableInfo(ref object pvarUdpConnTableInfo) {
             if ((this.ocx == null)) {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetUdpConnectTableInfo", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int pRetVal = this.ocx.GetUdpConnectTableInfo(ref pvarUdpConnTableInfo);
-            return pRetVal;
+            return this.ocx.GetUdpConnectTableInfo(ref pvarUdpConnTableInfo);
         }
 
         public virtual int GetUdpInfo(ref object pvarUdpInfo) {
             if ((this.ocx == null)) {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("GetUdpInfo", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int pRetVal = this.ocx.GetUdpInfo(ref pvarUdpInfo);
-            return pRetVal;
+            return this.ocx.GetUdpInfo(ref pvarUdpInfo);
         }
 
         /// <summary>
@@ -115,32 +105,28 @@ namespace AxSKSYSTEMINFOLib {
             if ((this.ocx == null)) {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("TcpConnectionBlackListAdd", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int pRetVal = this.ocx.TcpConnectionBlackListAdd(strLocalAddress, lLocalPort, strRemoteAddress, lRemotePort, lFlags);
-            return pRetVal;
+            return this.ocx.TcpConnectionBlackListAdd(strLocalAddress, lLocalPort, strRemoteAddress, lRemotePort, lFlags);
         }
 
         public virtual int TcpConnectionBlackListDel(string strLocalAddress, int lLocalPort, string strRemoteAddress, int lRemotePort, int lFlags) {
             if ((this.ocx == null)) {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("TcpConnectionBlackListDel", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int pRetVal = this.ocx.TcpConnectionBlackListDel(strLocalAddress, lLocalPort, strRemoteAddress, lRemotePort, lFlags);
-            return pRetVal;
+            return this.ocx.TcpConnectionBlackListDel(strLocalAddress, lLocalPort, strRemoteAddress, lRemotePort, lFlags);
         }
 
         public virtual int TcpConnectionBlackListGetInfo(ref object pvarTcpConnectionBlackListInfo) {
             if ((this.ocx == null)) {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("TcpConnectionBlackListGetInfo", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int pRetVal = this.ocx.TcpConnectionBlackListGetInfo(ref pvarTcpConnectionBlackListInfo);
-            return pRetVal;
+            return this.ocx.TcpConnectionBlackListGetInfo(ref pvarTcpConnectionBlackListInfo);
         }
 
         public virtual int TcpConnectionReset(string strLocalAddress, int lLocalPort, string strRemoteAddress, int lRemotePort, int lFlags) {
             if ((this.ocx == null)) {
                 throw new System.Windows.Forms.AxHost.InvalidActiveXStateException("TcpConnectionReset", System.Windows.Forms.AxHost.ActiveXInvokeKind.MethodInvoke);
             }
-            int pRetVal = this.ocx.TcpConnectionReset(strLocalAddress, lLocalPort, strRemoteAddress, lRemotePort, lFlags);
-            return pRetVal;
+            return this.ocx.TcpConnectionReset(strLocalAddress, lLocalPort, strRemoteAddress, lRemotePort, lFlags);
         }
 
         public virtual void AboutBox() {
