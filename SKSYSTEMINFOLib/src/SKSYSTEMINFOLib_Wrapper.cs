@@ -41,32 +41,10 @@ namespace SKSYSTEMINFOLib
         /// </summary>
         private void Init()
         {
-            IConnectionPoint connectionPoint = null;
-            // Guid(byte[]) needs exactly 16 bytes and reads the first three fields little-endian.
-            // The byte order here therefore differs from the hyphenated text form of the same IID.
-            Guid riid = new Guid(new byte[]
-            {
-                231,
-                156,
-                69,
-                107,
-                151,
-                159,
-                213,
-                17,
-                183,
-                186,
-                0,
-                192,
-                240,
-                45,
-                252,
-                103
-            });
+            Guid riid = typeof(_DSKSystemInfoEvents).GUID;
             // If the container has no point for this IID, the failing HRESULT becomes an exception
             // and the sink list below is never created.
-            this.m_ConnectionPointContainer.FindConnectionPoint(ref riid, out connectionPoint);
-            this.m_ConnectionPoint = (IConnectionPoint)connectionPoint;
+            this.m_ConnectionPointContainer.FindConnectionPoint(ref riid, out this.m_ConnectionPoint);
             this.m_aEventSinkHelpers = new ArrayList();
         }
 
